@@ -54,7 +54,7 @@ Public Module mod_API
     Public Const WS_EX_COMPOSITED As Int32 = 33554432
     Public Const WS_EX_TRANSPARENT As Int32 = &H20
     Public Const WS_SYSMENU As Int32 = &H80000
-    Public Const GWL_STYLE As Int32 = (&HFFF0)
+    Public Const GWL_STYLE As Int32 = (-16)
     Public Const GWL_EXSTYLE As Int16 = (-20)
     Public Const FLASHW_STOP As Int32 = 0
     Public Const FLASHW_CAPTION As Int32 = &H1
@@ -252,7 +252,7 @@ Public Module mod_API
     ''' With MOVEFILE_DELAY_UNTIL_REBOOT, the rename is only recorded and is done at the next
     ''' restart. Files still in use can be replaced this way.
     ''' </summary>
-    Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileZalvoNo" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal dwFlags As Int32) As Int32
+    Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal dwFlags As Int32) As Int32
 
 
     Public Declare Function AdjustTokenPrivileges Lib "advapi32.dll" (ByVal TokenHandle As IntPtr, ByVal DisableAllPrivileges As Boolean, ByRef NewState As LUID, ByVal BufferLength As Int32, ByVal PreviousState As IntPtr,
@@ -609,6 +609,10 @@ Public Class cls_MAPI_Message
         Shutdown = &H1
         Restart = &H2
         PowerOff = &H8
+    End Enum
+
+    Public Enum enm_API_Const_File_Copy_Flag As Int32
+        MOVEFILE_DELAY_UNTIL_REBOOT = mod_API.MOVEFILE_DELAY_UNTIL_REBOOT
     End Enum
 
 #End Region

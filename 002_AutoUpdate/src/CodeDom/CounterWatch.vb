@@ -469,7 +469,7 @@ Public Class CounterWatch : Implements IDisposable
             If _SortedItems.Item(_Index).Type = cls_CounterWatchItem.enm_CounterWatchItemType.Error OrElse _SortedItems.Item(_Index).Type = cls_CounterWatchItem.enm_CounterWatchItemType.Warning Then
                 ' Plain descriptions are wrapped in the monospaced HTMLText. HTML descriptions are
                 ' appended as they are, followed by a line break.
-                If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description, Nothing)
+                If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description)
                 If _SortedItems.Item(_Index).HtmlDescription IsNot Nothing AndAlso _SortedItems.Item(_Index).HtmlDescription.Length Then
                     _HtmlText.Append_HTML(_SortedItems.Item(_Index).HtmlDescription)
                     _HtmlText.Append_NewLine()
@@ -487,7 +487,7 @@ Public Class CounterWatch : Implements IDisposable
         _SortedItems = Me.CounterWatchItemList
         For _Index As Integer = 0 To _SortedItems.Count - 1
             If _SortedItems.Item(_Index).Type = cls_CounterWatchItem.enm_CounterWatchItemType.Error Then
-                If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description, Nothing)
+                If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description)
                 If _SortedItems.Item(_Index).HtmlDescription IsNot Nothing AndAlso _SortedItems.Item(_Index).HtmlDescription.Length Then
                     _HtmlText.Append_HTML(_SortedItems.Item(_Index).HtmlDescription)
                     _HtmlText.Append_NewLine()
@@ -504,7 +504,7 @@ Public Class CounterWatch : Implements IDisposable
         _SortedItems = Me.CounterWatchItemList
         For _Index As Integer = 0 To _SortedItems.Count - 1
             If _SortedItems.Item(_Index).Type = cls_CounterWatchItem.enm_CounterWatchItemType.Warning Then
-                If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description, Nothing)
+                If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description)
                 If _SortedItems.Item(_Index).HtmlDescription IsNot Nothing AndAlso _SortedItems.Item(_Index).HtmlDescription.Length Then
                     _HtmlText.Append_HTML(_SortedItems.Item(_Index).HtmlDescription)
                     _HtmlText.Append_NewLine()
@@ -525,7 +525,7 @@ Public Class CounterWatch : Implements IDisposable
         _SortedItems = Me.CounterWatchItemList
         For _Index As Integer = 0 To _SortedItems.Count - 1
             If _SortedItems.Item(_Index).Type = cls_CounterWatchItem.enm_CounterWatchItemType.Information Then
-                If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description, Nothing)
+                If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description)
                 If _SortedItems.Item(_Index).HtmlDescription IsNot Nothing AndAlso _SortedItems.Item(_Index).HtmlDescription.Length Then
                     _HtmlText.Append_HTML(_SortedItems.Item(_Index).HtmlDescription)
                     _HtmlText.Append_NewLine()
@@ -575,7 +575,7 @@ Public Class CounterWatch : Implements IDisposable
             End If
             ' Only the plain description takes the type color. An HTML description keeps its own
             ' formatting.
-            If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description, _Color, Nothing)
+            If _SortedItems.Item(_Index).Description <> String.Empty Then _HtmlText.AppendLine(_SortedItems.Item(_Index).Description, _Color)
             If _SortedItems.Item(_Index).HtmlDescription IsNot Nothing AndAlso _SortedItems.Item(_Index).HtmlDescription.Length Then
                 _HtmlText.Append_HTML(_SortedItems.Item(_Index).HtmlDescription)
                 _HtmlText.Append_NewLine()

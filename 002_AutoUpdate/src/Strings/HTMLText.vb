@@ -976,7 +976,7 @@ On Error Resume Next
             ' attribute early.
             Dim lu_URL As String = HttpUtility.HtmlEncode(u_URL)
 
-            If Not lu_URL.StartsWith("http://", True, Globalization.CultureInfo.InvariantCulture) Then lu_URL = String.Format("http://{0}", lu_URL)
+            If Not lu_URL.StartsWith("http://", True, System.Globalization.CultureInfo.InvariantCulture) Then lu_URL = String.Format("http://{0}", lu_URL)
 
             Return String.Format("<a href='{0}'>{1}</a>", lu_URL, lu_Text)
 

@@ -361,7 +361,7 @@ Public Module mod_String
         ' nothing, so "." and " " are dropped, while ",", "\", "/", "*", "-" and "&" become "_".
         ' Example: "a b.c/d" gives "abc_d".
         Dim Sp As String = "áÁäčČďĎéÉíÍľĽĺĹňŇóÓôŕŔřŘšŠťŤúÚůŮźžŽŹýÝ., \/*-&"
-        Dim Code As String = "aAacCdDeEiIlLILnNoOorRrRsStTuUuUzzZZyY _ _____"
+        Dim Code As String = "aAacCdDeEiIlLlLnNoOorRrRsStTuUuUzzZZyY _ _____"
         Dim wLen As Integer = Len(u_Value)
 
         For I As Integer = 1 To wLen
@@ -1022,7 +1022,7 @@ Public Module mod_String
 
         For Each B As Byte In bytes
             ' Each byte is reduced modulo a count taken from arrChars to pick its character.
-            oBuilder.Append(arrChars(B Mod (arrChars.Length - 1)))
+            oBuilder.Append(arrChars(B Mod arrChars.Length))
         Next
 
         ' Vráti kód.
@@ -1150,7 +1150,7 @@ Public Module mod_String
                 Case "ä"c
                     Code = "a"
                 Case "Ä"c
-                    Code = "a"
+                    Code = "A"
                 Case "č"c
                     Code = "c"
                 Case "Č"c
