@@ -1021,7 +1021,8 @@ Public Module mod_String
         Dim oBuilder As New System.Text.StringBuilder(KeyLength)
 
         For Each B As Byte In bytes
-            ' Each byte is reduced modulo the length of arrChars, so any character of the set can be picked.
+            ' Each byte is reduced modulo the length of arrChars, so any character of the set can
+            ' be picked.
             oBuilder.Append(arrChars(B Mod arrChars.Length))
         Next
 
