@@ -8,7 +8,6 @@ Public Module mod_Exceptions
     Public Class ZalvonoException
 
         Public Enum enm_ExceptionTypes
-            [Error] = 0
             Validation
         End Enum
 
