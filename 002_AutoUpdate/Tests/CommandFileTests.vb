@@ -65,7 +65,7 @@ Public Class CommandFileTests
 
     ''' <summary>
     ''' Runs as root, which Mono counts as administrator, with the kernel32 stand-in beside the
-    ''' tests: it records the delayed move in MoveFileEx.txt.
+    ''' tests: it records the delayed move and delete in MoveFileEx.txt.
     ''' </summary>
     <Fact>
     Public Sub LeavesADestinationInUseForTheRestart()
@@ -73,18 +73,22 @@ Public Class CommandFileTests
         Dim lo_Source As String = Path.Combine(lo_Work, "new.txt"), lo_Destination As String = Path.Combine(lo_Work, "target.txt")
         File.WriteAllText(lo_Source, "new")
         File.WriteAllText(lo_Destination, "old")
+        Dim lo_Obsolete As String = Path.Combine(lo_Work, "obsolete.txt")
+        File.WriteAllText(lo_Obsolete, "x")
         Dim lo_Log As String = Path.Combine(lc_Folder, "MoveFileEx.txt")
         File.Delete(lo_Log)
         Dim lo_Watch As New CounterWatch, lo_RebootCount As Integer, lo_Result As ZalvonoException
 
-        Using lo_Held As New FileStream(lo_Destination, FileMode.Open, FileAccess.Read, FileShare.Read)
-            lo_Result = Execute(lo_Watch, lo_RebootCount, "MOVE|in-use/new.txt|in-use/target.txt")
+        Using lo_Held As New FileStream(lo_Destination, FileMode.Open, FileAccess.Read, FileShare.Read),
+              lo_HeldObsolete As New FileStream(lo_Obsolete, FileMode.Open, FileAccess.Read, FileShare.Read)
+            lo_Result = Execute(lo_Watch, lo_RebootCount, "MOVE|in-use/new.txt|in-use/target.txt", "DELETE|in-use/obsolete.txt")
         End Using
 
         Assert.True(lo_Result.Result)
-        Assert.Equal(1L, lo_Watch.Successfully)
-        Assert.Equal(1, lo_RebootCount)
-        Assert.Equal(lo_Source & "|" & lo_Destination & "|5", File.ReadAllText(lo_Log).Trim())
+        Assert.Equal(2L, lo_Watch.Successfully)
+        Assert.Equal(0L, lo_Watch.Errors)
+        Assert.Equal(2, lo_RebootCount)
+        Assert.Equal({lo_Source & "|" & lo_Destination & "|5", lo_Obsolete & "|(none)|4"}, File.ReadAllLines(lo_Log))
         Assert.Equal("old", File.ReadAllText(lo_Destination))
     End Sub
 

@@ -16,6 +16,9 @@ Public Class HTMLTextTests
     Public Sub MaxLinesCountCutsTheOldestLinesPastTheCap()
         Dim lo_Html As New HTMLText
         lo_Html.MaxLinesCount = 15
+        ' A Clear in the middle of a line leaves nothing of it to charge to the next line.
+        lo_Html.Append("partial")
+        lo_Html.Clear()
 
         For I As Integer = 1 To 16
             lo_Html.AppendLine(String.Format("L{0:00}", I))

@@ -17,7 +17,7 @@ Public Class StringTests
 
     <Fact>
     Public Sub DiacriticsFileSystemNamesAndKeysUseTheWholeTable()
-        Assert.Equal("AaAa", RemoveDiacriticals("ÄäÁá"))
+        Assert.Equal("AaAaRr", RemoveDiacriticals("ÄäÁáŘř"))
         Assert.Equal("lLlL", Convert_To_FileSystemString("ĺĹľĽ"))
         Assert.Equal("abc_d", Convert_To_FileSystemString("a b.c/d"))
         ' With 2000 random characters the last one of the set, "0", is as good as certain.

@@ -252,7 +252,7 @@ Public Module mod_API
     ''' With MOVEFILE_DELAY_UNTIL_REBOOT, the rename is only recorded and is done at the next
     ''' restart. Files still in use can be replaced this way.
     ''' </summary>
-    Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileExA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal dwFlags As Int32) As Int32
+    Declare Function MoveFileEx Lib "kernel32" Alias "MoveFileExA" (ByVal lpExistingFileName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpNewFileName As String, ByVal dwFlags As Int32) As Int32
 
 
     Public Declare Function AdjustTokenPrivileges Lib "advapi32.dll" (ByVal TokenHandle As IntPtr, ByVal DisableAllPrivileges As Boolean, ByRef NewState As LUID, ByVal BufferLength As Int32, ByVal PreviousState As IntPtr,

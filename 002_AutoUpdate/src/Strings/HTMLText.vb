@@ -1092,6 +1092,7 @@ On Error Resume Next
             Public Sub Clear()
                 If Me.LinesLength IsNot Nothing Then Me.LinesLength.Clear()
 
+                Me.CurrentLength = 0
                 Me.TotalLength = 0
             End Sub
 

@@ -1180,7 +1180,7 @@ Public Module mod_String
                     Code = "o"
                 Case "Ó"c, "Ô"c
                     Code = "O"
-                Case "ŕ"c
+                Case "ŕ"c, "ř"c
                     Code = "r"
                 Case "Ŕ"c, "Ř"c
                     Code = "R"
