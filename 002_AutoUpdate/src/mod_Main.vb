@@ -52,13 +52,16 @@ Dim updateLogPath As String
 	
 dim exC as Integer = 0
 
-	' Anything still running after the wait is ended so its files can be replaced.
+	' Anything still running after the wait is ended, and waited for up to 4000 ms, so its files
+	' are free to be replaced.
 	For Each p As Process In Process.GetProcessesByName("OBERON")  ' do not localize
 		p.Kill
+		p.WaitForExit(4000)
 	Next
 
 	For Each p As Process In Process.GetProcessesByName("OBERON Center")  ' do not localize
 		p.Kill
+		p.WaitForExit(4000)
 	Next
 
 	updater = New AutoUpdateOBERON
@@ -89,7 +92,7 @@ dim mb As MsgBoxResult
 	If exC <> 0 Then
 		win.TopMost = False
 		' DefaultButton2 makes No the default, so pressing Enter does not reboot.
-		mb = MsgBox(String.Format("Pri aktualizovaní OBERON-u neboli niektoré súbory nahradené (celkom {1}), pretože sú v tejto chvíli používané. Pre dokončenie aktualizácie je potrebné reštartovať počítač.{0}{0}Reštartovať počítač?", vbNewLine, exC), MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "Aktualizácia systému OBERON")
+		mb = MsgBox(String.Format("Pri aktualizovaní OBERON-u neboli niektoré súbory nahradené (celkom {1}), pretože sú v tejto chvíli používané. Pre dokončenie aktualizácie je potrebné reštartovať počítač.{0}{0}Reštartovať počítač?", vbNewLine, exC), MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "Aktualizácia systému OBERON")
 		If mb = MsgBoxResult.Yes Then
 			ExitWindows(ExitWindowsAction.Restart, True)
 		End If

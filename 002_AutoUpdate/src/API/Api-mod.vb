@@ -224,6 +224,7 @@ Public Module mod_API
     Public Sub DisableProcessWindowsGhosting()
     End Sub
     Declare Function GetCurrentProcess Lib "kernel32.dll" () As IntPtr
+    Declare Function CloseHandle Lib "kernel32.dll" (ByVal hObject As IntPtr) As Boolean
 
     Declare Function Sleep Lib "kernel32" (ByVal dwMilliseconds As Int32) As Int32
 
@@ -343,7 +344,7 @@ Public Class cls_MAPI_Message
     <DllImport("mpr.dll")> _
     Public Function WNetDisconnectDialog(ByVal phWnd As Int32, ByVal piType As Int32) As Int32
     End Function
-    <DllImport("mpr.dll")> _
+    <DllImport("mpr.dll", CharSet:=CharSet.Unicode)> _
     Public Function WNetRestoreConnectionW(ByVal phWnd As Int32, ByVal psLocalDrive As String) As Int32
     End Function
 
@@ -705,6 +706,7 @@ Public Class cls_MAPI_Message
         Else
             ExitWindowsEx(u_ExitWindowsAction, 0)
         End If
+        CloseHandle(tHandle)
     End Sub
 
 

@@ -194,19 +194,19 @@ Ending:
             Return (Return_Val)
         End If
 
-        If u_FileSize > 1024 And u_FileSize < 1048576 Then
+        If u_FileSize >= 1024 And u_FileSize < 1048576 Then
             ' KiloByte (KB) - medzi 1024 B (1 KB) - 1048576 B (1024 KB)
             Return_Val = Math.Round(u_FileSize / 1024, 2) & " kB"
             Return (Return_Val)
         End If
 
-        If u_FileSize > 1048576 And u_FileSize < 1073741824 Then
+        If u_FileSize >= 1048576 And u_FileSize < 1073741824 Then
             ' MegaByte (MB) - medzi 1048576 B (1 MB) - 1073741824 B (1024 MB)
             Return_Val = Math.Round(u_FileSize / 1024 / 1024, 2) & " MB"
             Return (Return_Val)
         End If
 
-        If u_FileSize > 1073741824 Then
+        If u_FileSize >= 1073741824 Then
             ' GigaByte (GB) - vecsie ako 1073741824 B (1024 MB)
             Return_Val = Math.Round(u_FileSize / 1024 / 1024 / 1024, 2) & " GB"
             Return (Return_Val)

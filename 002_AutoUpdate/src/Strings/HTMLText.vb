@@ -87,7 +87,7 @@ Namespace Strings
             Set(ByVal value As Integer)
                 ' The Throw sits above On Error Resume Next, where the handler cannot swallow it;
                 ' every guard in this class uses the same layout.
-                If value < 250 Then Throw New ArgumentOutOfRangeException("Zadaná hodnota je príliš nízka.", Me.GetType().Name)
+                If value < 250 Then Throw New ArgumentOutOfRangeException(Me.GetType().Name, "Zadaná hodnota je príliš nízka.")
 
 On Error Resume Next
                 prp_MaxAppendTextLength = value
@@ -667,15 +667,16 @@ On Error Resume Next
                     ' The anchor's content must stay a single text node. showHide replaces
                     ' obj.firstChild.data with the show/hide label plus the caption, so markup
                     ' inside the <a> would change what gets replaced. The caption is lowercased
-                    ' here and in the link text, so the toggled text matches.
-                    .Append(String.Format("<a href=""#"" style=""text-decoration:none;"" onclick=""showHide(this,'Region_{0}','{1}')"">", Me.lc_RegionIndex, lu_Caption))
+                    ' here and in the link text, so the toggled text matches; it is encoded for
+                    ' the script string and for the text, so quotes and markup stay plain text.
+                    .Append(String.Format("<a href=""#"" style=""text-decoration:none;"" onclick=""showHide(this,'Region_{0}','{1}')"">", Me.lc_RegionIndex, HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(lu_Caption))))
 
                     If u_Collapsed Then
                         .Append(C_REGION_SHOW)
-                        .Append(lu_Caption)
+                        .Append(HttpUtility.HtmlEncode(lu_Caption))
                     Else
                         .Append(C_REGION_HIDE)
-                        .Append(lu_Caption)
+                        .Append(HttpUtility.HtmlEncode(lu_Caption))
                     End If
 
                     .Append("</a>")

@@ -233,11 +233,10 @@ Public Module mod_String
                 If u_ApplyTRIM Then J = Trim(J)
 
                 ' Upravime pole.
-                If J = String.Empty Then
+                If J = lo_Values(I) Then
                 Else
-                    ' An element that is empty after trimming is not written back. With
-                    ' u_ApplyTRIM it therefore keeps its original whitespace instead of becoming
-                    ' "".
+                    ' An element is written back only when trimming changed it, so with
+                    ' u_ApplyTRIM one of whitespace only becomes "".
                     lo_Values(I) = J
                 End If
             Next
@@ -399,10 +398,11 @@ Public Module mod_String
         Dim H As Integer
 
         ' Each pair of characters is read as one hex byte and becomes one character. Example:
-        ' "4142" gives "AB". With an odd length, the last single digit is read on its own.
+        ' "4142" gives "AB". With an odd length, the last single digit is read on its own. A pair
+        ' that is not hex gives no character.
         For I = 1 To u_Value.Length Step 2
             S = Mid$(u_Value, I, 2)
-            H = "&h" & S
+            If Not Integer.TryParse(S, System.Globalization.NumberStyles.HexNumber, Nothing, H) Then Continue For
             Value = Chr(H)
 
             builder.Append(Value)
@@ -460,10 +460,9 @@ Public Module mod_String
 
         ' Zistíme, kolko bajtov sa vrátilo.
         Dim Length As Integer = u_String.IndexOf(u_EndStringChar)
-        ' The text is cut only when the terminator occurs after position 0. Example: "ab" &
-        ' vbNullChar & "xy" gives "ab", but a string that starts with the terminator is returned
-        ' unchanged.
-        If Length > 0 Then
+        ' The text is cut at the first terminator. Example: "ab" & vbNullChar & "xy" gives "ab", and
+        ' a string that starts with the terminator gives "".
+        If Length >= 0 Then
             Dim NewText As String = Mid$(u_String, 1, Length)
             Values = NewText
         End If
@@ -763,11 +762,12 @@ Public Module mod_String
                 End If
             Next
         Else
-            ' When order is ignored, each element of the first array only has to occur somewhere
-            ' in the second, with an exact match through Array.IndexOf. The lengths were already
-            ' checked to be equal.
+            ' When order is ignored, each element of the first array takes its own exact match out
+            ' of a copy of the second, so duplicates count. The lengths were already checked to be
+            ' equal.
+            Dim lo_Rest As New List(Of String)(u_Array2)
             For J = 0 To u_Array1.Length - 1
-                If Array.IndexOf(u_Array2, u_Array1(J)) < 0 Then Return False
+                If Not lo_Rest.Remove(u_Array1(J)) Then Return False
             Next
         End If
 
@@ -1017,6 +1017,7 @@ Public Module mod_String
         ' KeyLength sets both the number of random bytes and the length of the key, one character
         ' per byte. KeyLength 0 gives "".
         oCrypto.GetNonZeroBytes(bytes)
+        oCrypto.Dispose()
 
         Dim oBuilder As New System.Text.StringBuilder(KeyLength)
 
