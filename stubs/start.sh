@@ -5,8 +5,8 @@
 # program, then starts AutoUpdate from that folder, under Xvfb unless DISPLAY is set.
 set -e
 root=$(cd "$(dirname "$0")/.." && pwd)
-out="$root/002_AutoUpdate/src/bin/Debug/net48"
-dotnet build "$root/002_AutoUpdate/src" -v q -nologo
+out="$root/AutoUpdate/src/bin/Debug/net48"
+dotnet build "$root/AutoUpdate/src" -v q -nologo
 gcc -o "$out/OBERON.exe" "$root/stubs/main_program.c"
 cp "$out/OBERON.exe" "$out/OBERON Center.exe"
 gcc -shared -fPIC -o "$out/libkernel32.so" "$root/stubs/winapi.c"
