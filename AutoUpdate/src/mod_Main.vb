@@ -50,7 +50,7 @@ Dim updateLogPath As String
 			End If
 	Loop
 	
-dim exC as Integer = 0
+dim rebootCount as Integer = 0
 
 	' Anything still running after the wait is ended, and waited for up to 4000 ms, so its files
 	' are free to be replaced.
@@ -65,9 +65,9 @@ dim exC as Integer = 0
 	Next
 
 	updater = New AutoUpdateOBERON
-	' exC receives the count of files left unreplaced because they were in use; nonzero leads to
-	' the reboot prompt.
-	ex = updater.ExecuteCommandFromFile(cw, exC)
+	' rebootCount receives the count of files left unreplaced because they were in use; nonzero
+	' leads to the reboot prompt.
+	ex = updater.ExecuteCommandFromFile(cw, rebootCount)
 	
 	updateDescription = cw.GetDescription(False)
 	If Len(updateDescription) > 1500 Then
@@ -89,10 +89,10 @@ dim exC as Integer = 0
 	
 dim mb As MsgBoxResult
 	' Only reached when the command file ran; otherwise nothing is restarted.
-	If exC <> 0 Then
+	If rebootCount <> 0 Then
 		win.TopMost = False
 		' DefaultButton2 makes No the default, so pressing Enter does not reboot.
-		mb = MsgBox(String.Format("Pri aktualizovaní OBERON-u neboli niektoré súbory nahradené (celkom {1}), pretože sú v tejto chvíli používané. Pre dokončenie aktualizácie je potrebné reštartovať počítač.{0}{0}Reštartovať počítač?", vbNewLine, exC), MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "Aktualizácia systému OBERON")
+		mb = MsgBox(String.Format("Pri aktualizovaní OBERON-u neboli niektoré súbory nahradené (celkom {1}), pretože sú v tejto chvíli používané. Pre dokončenie aktualizácie je potrebné reštartovať počítač.{0}{0}Reštartovať počítač?", vbNewLine, rebootCount), MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "Aktualizácia systému OBERON")
 		If mb = MsgBoxResult.Yes Then
 			ExitWindows(ExitWindowsAction.Restart, True)
 		End If

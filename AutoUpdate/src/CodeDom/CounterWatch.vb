@@ -119,31 +119,31 @@ Public Class CounterWatch : Implements IDisposable
     End Sub
     Public Function TimeToString() As String
         On Error Resume Next
-        Dim _Sec As Long
+        Dim _Milliseconds As Long
         ' While the stopwatch is running the stored value is still 0, so the live elapsed time is
         ' read. After Stop the stored value is used.
         If Me.lc_Stopwatch_ElapsedMilliseconds = 0 Then
-            _Sec = Me.lc_Stopwatch.ElapsedMilliseconds
+            _Milliseconds = Me.lc_Stopwatch.ElapsedMilliseconds
         Else
-            _Sec = Me.lc_Stopwatch_ElapsedMilliseconds
+            _Milliseconds = Me.lc_Stopwatch_ElapsedMilliseconds
         End If
         '8.42 » 8ms
-        If _Sec < 1000 Then
-            TimeToString = CStr(_Sec) & " ms"
+        If _Milliseconds < 1000 Then
+            TimeToString = CStr(_Milliseconds) & " ms"
             Exit Function
         End If
         '1.42 » 1s
-        If _Sec < 60000 Then
+        If _Milliseconds < 60000 Then
             ' Int truncates, so 1420 ms shows as "1 s" and 59999 ms as "59 s".
-            TimeToString = CStr(Int(_Sec / 1000)) & " s"
+            TimeToString = CStr(Int(_Milliseconds / 1000)) & " s"
             Exit Function
         End If
         '10:40
         Dim _Date As Date
-        If _Sec < 3600000 Then
+        If _Milliseconds < 3600000 Then
             ' Adding the milliseconds to an empty Date and keeping only the time part formats a
             ' duration. Example: 640000 ms gives "10:40".
-            _Date = _Date.AddMilliseconds(_Sec)
+            _Date = _Date.AddMilliseconds(_Milliseconds)
             TimeToString = _Date.ToString("mm:ss")
             Exit Function
         End If
@@ -151,7 +151,7 @@ Public Class CounterWatch : Implements IDisposable
         Dim _DateNH As Date
         ' Only the time of day is printed, so the day part is not shown. Example: 90000000 ms (25
         ' hours) prints "01:00:00".
-        _DateNH = _DateNH.AddMilliseconds(_Sec)
+        _DateNH = _DateNH.AddMilliseconds(_Milliseconds)
         TimeToString = _DateNH.ToString("HH:mm:ss")
     End Function
     Public Sub AddError(ByVal u_ErrorDescription As String, Optional ByVal u_ErrorNumber As Long = Nothing, Optional ByVal u_IgnoreIfExists As Boolean = Nothing, Optional ByVal u_ImportantLevel As Integer = Nothing)

@@ -717,7 +717,7 @@ On Error Resume Next
 
 #Region "Append Hyperlink"
 
-        Public Sub Append_Hyperlink(ByVal u_Test As String, Optional ByVal u_Target As enm_HyperlinkTargetTypes = enm_HyperlinkTargetTypes.NewWindow, Optional ByVal u_Address As String = Nothing)
+        Public Sub Append_Hyperlink(ByVal u_Text As String, Optional ByVal u_Target As enm_HyperlinkTargetTypes = enm_HyperlinkTargetTypes.NewWindow, Optional ByVal u_Address As String = Nothing)
             If Me.prp_MaxLinesCount <> 0 Then Throw New InvalidOperationException("Hypertextový odkaz nie je možné pridať, pokiaľ je zapnuté obmedzenie na maximálny počet riadkov HTML textu (vlastnosť 'MaxLinesCount').")
 
 On Error Resume Next
@@ -726,9 +726,9 @@ On Error Resume Next
                 ' Produces href="javascript:void(EVENT_<u_Address>);", e.g. address 42 gives
                 ' javascript:void(EVENT_42);. C_HYPERLINK_EVENT_HREF is public, so this format is
                 ' part of the class's contract.
-                Me.lc_StringBuilder.Append(String.Format("<a href=""{0}{1});"">{2}</a>", C_HYPERLINK_EVENT_HREF, u_Address, u_Test))
+                Me.lc_StringBuilder.Append(String.Format("<a href=""{0}{1});"">{2}</a>", C_HYPERLINK_EVENT_HREF, u_Address, u_Text))
             Else
-                Me.lc_StringBuilder.Append(String.Format("<a href=""{0}"" target=""_blank"">{1}</a>", u_Address, u_Test))
+                Me.lc_StringBuilder.Append(String.Format("<a href=""{0}"" target=""_blank"">{1}</a>", u_Address, u_Text))
             End If
 
             If Me.prp_MaxLinesCount <> 0 Then Me.lc_LinesLengthInfo.AddLength(Me.lc_StringBuilder)
