@@ -472,8 +472,7 @@ Public Class cls_MAPI_Message
         ''' and ToRectangle round-trip without a one-pixel shift.
         ''' </summary>
         Public Shared Function FromRectangle(ByVal r As System.Drawing.Rectangle) As RECT
-            Dim _ret = New RECT(r.Left, r.Top, r.Right, r.Bottom)
-            Return _ret
+            Return New RECT(r.Left, r.Top, r.Right, r.Bottom)
         End Function
 
     End Structure
@@ -723,7 +722,6 @@ Public Class cls_MAPI_Message
         On Error Resume Next
 
         Dim Msg As New Windows.Forms.Message()
-        Msg = New Windows.Forms.Message()
 
         ' WM_SETREDRAW with wParam 0 stops redrawing and with 1 lets it resume.
         If u_SuspendDrawing Then

@@ -299,7 +299,7 @@ Ending:
                 If Basic.BasicMethods.ApplicationIsRunningAsAdministrator = False Then
                     Return [Get]("Nie je možné nahradiť súbor '" & u_FilePath_Destination & "', pretože v tejto chvíli je už používaný. Aby bolo možné súbor nahradiť, aplikáciu je potrebné spustiť s právami administrátora.", ZalvonoException.enm_ExceptionTypes.Validation)
                 Else
-                    Dim Int_Ret As Integer = API.mod_API.MoveFileEx(u_FilePath_Source, u_FilePath_Destination, 5)
+                    Dim Int_Ret As Integer = API.mod_API.MoveFileEx(u_FilePath_Source, u_FilePath_Destination, API.mod_API.MOVEFILE_REPLACE_EXISTING Or API.mod_API.MOVEFILE_DELAY_UNTIL_REBOOT)
                     ' The Win32 call returns 0 on failure.
                     If Int_Ret = 0 Then
                         Return [Get]("Chyba pri presúvaní súboru z '" & u_FilePath_Source & "' do '" & u_FilePath_Destination & "'.")
@@ -371,7 +371,7 @@ Ending:
 
         ' skusim bez pricinenia reboot zariadenia
         Dim Return_Val As ZalvonoException = GetDefault()
-        Dim Enum_File_Usage As TriState = TriState.UseDefault : Enum_File_Usage = File_IsUse(u_FilePath)
+        Dim Enum_File_Usage As TriState = File_IsUse(u_FilePath)
         If Enum_File_Usage = TriState.True Then
             ' subor som nemohol vymazat, pretoze je prave pouzivany
             ' takze z pedsadim azda  abude mozne ho po restarte vymazat

@@ -165,8 +165,6 @@ Public Module mod_String
     Public Function Convert_To_ArrayString(ByVal u_Value As String, Optional ByVal u_SeparatorUsingType As enm_StringSeparator_UsingTypes = enm_StringSeparator_UsingTypes.Behind, Optional ByVal u_Separator As Char = "|"c, Optional ByVal u_ApplyTRIM As Boolean = False) As String()
         On Error Resume Next
 
-        Dim lo_TMP As String() = Nothing
-
         ' Ak je hodnota prázdna, tak sa vráti prázdne pole.
         If u_Value = String.Empty Then Return New String() {}
 
@@ -242,10 +240,8 @@ Public Module mod_String
             Next
         End If
 
-        lo_TMP = lo_Values
-
         ' Vrátime pole.
-        Return lo_TMP
+        Return lo_Values
     End Function
 
     ''' <summary>Prevedie sa pole reťazcov na pole daného dátového typu.</summary>
@@ -1008,8 +1004,7 @@ Public Module mod_String
         On Error Resume Next
 
         Dim sChars As String = "ABCDEFGHJKLMNOPQRSTUVWXYZ234567890"
-        Dim arrChars(sChars.Length - 1) As Char
-        arrChars = sChars.ToCharArray
+        Dim arrChars As Char() = sChars.ToCharArray
         Dim bytes(KeyLength - 1) As Byte
 
         Dim oCrypto As New System.Security.Cryptography.RNGCryptoServiceProvider()
@@ -1046,23 +1041,22 @@ Public Module mod_String
 
         Dim charr() As Char = u_Value.ToCharArray
         Dim Length As Integer = u_Value.Length
-        Dim ch As Integer
+        Dim I As Integer
         Dim retval As Integer = 0
 
-        Do While (ch < Length)
-            Dim num As Integer = AscW(charr(ch))
+        Do While (I < Length)
+            Dim num As Integer = AscW(charr(I))
             ' Mod binds tighter than +, so each character adds ((position + 1) * code) Mod 31.
             ' Example: "AB" gives (1*65 Mod 31 = 3) + (2*66 Mod 31 = 8) = 11.
-            retval = (retval + ((ch + 1) * num) Mod 31)
-            ' This only advances ch by one; the value returned by Math.Max is discarded.
-            Math.Max(Threading.Interlocked.Increment(ch), (ch - 1))
+            retval = (retval + ((I + 1) * num) Mod 31)
+            I += 1
         Loop
 
         ' Protection before empty Hash.
-        If CBool(retval = Integer.MinValue) Or CBool(retval = &H80000001) Then
+        If retval = Integer.MinValue Or retval = &H80000001 Then
             ' A computed hash equal to one of the two reserved values is shifted by 2, so it can
             ' never be mistaken for the result for Nothing or "".
-            Return CInt((retval + 2))
+            Return retval + 2
 
         Else
             ' Returning value.
@@ -1343,7 +1337,6 @@ Public Module mod_String
 
     Public Function ReplaceInvalidChars(ByVal u_String As String, ByVal u_InvalidChar As String(), ByVal u_ReplaceChar As String()) As String
         On Error Resume Next
-        On Error Resume Next
 
         If u_String = Nothing OrElse u_String = String.Empty Then Return String.Empty
         If u_InvalidChar Is Nothing OrElse u_InvalidChar.Length = 0 Then Return u_String
@@ -1398,8 +1391,6 @@ Public Module mod_String
 
         Dim u_StringOrigin As String = u_String
         Dim NewString As String = ""
-
-        On Error Resume Next
 
         If u_StringOrigin = Nothing OrElse u_StringOrigin = String.Empty Then Return String.Empty
         If u_ValidChar Is Nothing OrElse u_ValidChar.Length = 0 Then Return u_StringOrigin
@@ -1487,23 +1478,23 @@ Public Module mod_String
         ' Text je predpokladaný ako prvý v poradí.
         On Error Resume Next
 
-        Dim I As String
-        Dim F As String = Nothing
-        For Each I In u_Texts
-            ' An empty entry never replaces a value once F is set. Among equal lengths the first
-            ' one wins, because the test uses a strict ">". Example: {"", "ab", "xyz", "abc"}
-            ' gives "xyz".
-            If I <> String.Empty And F <> String.Empty Then
-                If I.Length > F.Length Then
+        Dim lo_Text As String
+        Dim lo_Longest As String = Nothing
+        For Each lo_Text In u_Texts
+            ' An empty entry never replaces a value once lo_Longest is set. Among equal lengths
+            ' the first one wins, because the test uses a strict ">". Example: {"", "ab", "xyz",
+            ' "abc"} gives "xyz".
+            If lo_Text <> String.Empty And lo_Longest <> String.Empty Then
+                If lo_Text.Length > lo_Longest.Length Then
                     ' New Value.
-                    F = I
+                    lo_Longest = lo_Text
                 End If
-            ElseIf F = String.Empty Then
-                F = I
+            ElseIf lo_Longest = String.Empty Then
+                lo_Longest = lo_Text
             End If
         Next
 
-        Return F
+        Return lo_Longest
 
     End Function
 

@@ -16,9 +16,7 @@ Public Module mod_Timers
         Dim lTime As Integer
         lTime = My.Computer.Clock.TickCount
         While True
-            Dim uIsTimeOut As Boolean
-            uIsTimeOut = IsTimeOut(lTime, uWaitMilisecond)
-            If uIsTimeOut = True Then Exit While
+            If IsTimeOut(lTime, uWaitMilisecond) Then Exit While
             ' Pumps window messages so the form stays responsive during this busy wait.
             Call Application.DoEvents()
         End While
